@@ -69,7 +69,7 @@ Public Class FixedAmountByMarketValueMoneyManager
             If contracts > maxqty Then contracts = maxqty
             contracts = RTZR(CStr(contracts), roundn)
             If exchRate <> 1 Then
-                MMInfo = "(" & RTZ(famt.ToString) & " / (" & ps & " * " & exchRate.ToString & ")) = " & contracts.ToString & " " & txt & "s"
+                MMInfo = "(" & RTZ(famt.ToString) & " / (" & ps & ")) = " & contracts.ToString & " " & txt & "s"
             Else
                 MMInfo = "(" & RTZ(famt.ToString) & " / " & ps & ") = " & contracts.ToString & " " & txt & "s"
             End If
