@@ -320,7 +320,7 @@ Public Class FixedFractionalWithStdDeviationRiskMoneyManager
                 bardCount = QALogRow + 1
 
                 ' Writes oldest first, the reverse of the order used to collect the closes.
-                For idx As Integer = HistoricalBars - 1 To 0 Step -1
+                For idx As Integer = barCount - 1 To 0 Step -1
                     pText = vbTab & PriceDate(idx).ToString("yyyyMMdd HHmm") & vbTab & PriceClose(idx).ToString() & vbTab & exchRate.ToString & vbTab & nums(idx).ToString
                     WriteToQALog(pText)
                 Next
