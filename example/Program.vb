@@ -1,7 +1,7 @@
 ' A short example that does the host program's part: it loads MMStrategies.dll, creates one
 ' strategy, hands it the parameters, the instrument and the price bars given on the command line,
 ' and prints what the strategy computes.
-Module Program
+Public Module Program
 
     Function Main(ByVal args As String()) As Integer
         Dim library = Reflection.Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MMStrategies.dll"))

@@ -157,3 +157,26 @@ Public Class JobTests
         Assert.Equal(0.25, allocation.GetAllocation(New exEquityBarRecord, New exEquityBarRecord))
     End Sub
 End Class
+
+''' <summary>The example program, which does the host's part: what a user runs.</summary>
+Public Class ExampleTests
+    Inherits HostTest
+
+    <Fact>
+    Public Sub RunsTheNamedStrategyOnTheInputsGiven()
+        Dim output As New StringWriter
+        Dim console = System.Console.Out
+        System.Console.SetOut(output)
+        Try
+            Assert.Equal(0, Example.Program.Main({"FixedAmountMoneyManager", "price=50", "rate=1.25", "assetclass=2", "Fixed Amount=12000"}))
+            Assert.Equal(1, Example.Program.Main({"NoSuchStrategy"}))
+        Finally
+            System.Console.SetOut(console)
+        End Try
+        Dim lines = output.ToString().Split({Environment.NewLine}, StringSplitOptions.None)
+        Assert.Equal("Quantity:    192", lines(2))
+        Assert.Equal("MMInfo:      Fixed Amount By Price: (12000 / (50 * 1.25)) = 192 Units", lines(3))
+        Assert.Equal("There is no strategy class named NoSuchStrategy. The strategies are:", lines(4))
+        Assert.Contains("pmFixedGroupAllocation", output.ToString())
+    End Sub
+End Class
