@@ -1,7 +1,7 @@
 Imports pmInterface.pmExData
 ''' <summary>
 ''' Sizes a trade as a fixed cash amount divided by multiplier times average true range times point
-''' value, times exchange rate.
+''' value, with the prices of the average true range converted at the exchange rate.
 ''' </summary>
 Public Class FixedAmountWithATRRiskMoneyManager
     Inherits pmInterface.pmMoneyManagementBase
@@ -116,17 +116,13 @@ Public Class FixedAmountWithATRRiskMoneyManager
             If basis = 0 Then
                 contracts = 0
             Else
-                contracts = fixedAmt / (basis * exchRate)
+                contracts = fixedAmt / basis
             End If
             If contracts < 0 Then contracts = 0
             contracts = Math.Floor(contracts)
             If contracts > maxqty Then contracts = maxqty
             contracts = RTZR(CStr(contracts), roundn)
-            If exchRate <> 1 Then
-                MMInfo = "(" & RTZ(famt.ToString) & " / (" & RTZ(basis.ToString) & " * " & exchRate.ToString & ")) = " & contracts.ToString & " " & txt & "s"
-            Else
-                MMInfo = "(" & RTZ(famt.ToString) & " / " & RTZ(basis.ToString) & ") = " & contracts.ToString & " " & txt & "s"
-            End If
+            MMInfo = "(" & RTZ(famt.ToString) & " / " & RTZ(basis.ToString) & ") = " & contracts.ToString & " " & txt & "s"
         Catch ex1 As Exception
             ' A failure here is not rethrown. The inputs are shown in a message box and the method
             ' carries on with whatever contracts held.

@@ -112,6 +112,13 @@ Public Class RuleTests
         mm.InstRec.PointValue = 50
         ' Prices are taken into account currency: at rate 0.5 the ATR of 4 becomes 2.
         Assert.Equal("Fixed Fractional with ATR Risk: ((0.05*100000) / (1*2*50) = 50 s", mm.ApplyMM(104, 100000, 0.5).MMInfo)
+        ' Fixed Amount with ATR Risk converts the same way and divides by that basis alone.
+        Dim amount As New FixedAmountWithATRRiskMoneyManager With {.PriceBars = FourBars()}
+        amount.SetParameterValue("ATR Lookback", 3)
+        amount.InstRec.PointValue = 50
+        Dim r = amount.ApplyMM(104, 0, 0.5)
+        Assert.Equal(100, r.MMContracts)
+        Assert.Equal("Fixed Amount with ATR Risk: (10000 / 100) = 100 s", r.MMInfo)
         ' A lookback longer than the history meets a missing close first and gives no ATR.
         mm.SetParameterValue("ATR Lookback", 4)
         Assert.Equal(0, mm.ApplyMM(104, 100000, 1).MMContracts)
