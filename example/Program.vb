@@ -47,6 +47,10 @@ Public Module Program
 
         Console.WriteLine("Strategy:    " & strategy.StrategyName)
         Console.WriteLine("Description: " & strategy.StrategyDescription)
+        For Each p As exParameterRecord In strategy.Parameters
+            Console.WriteLine("Parameter:   " & p.Name & " = " & p.Value.ToString(CultureInfo.InvariantCulture) &
+                              " (default " & p.DefaultValue.ToString(CultureInfo.InvariantCulture) & "): " & p.Description)
+        Next
         If moneyManager Is Nothing Then
             Dim allocation = CType(strategy, IpmGroupAllocationBase).GetAllocation(New exEquityBarRecord, New exEquityBarRecord)
             Console.WriteLine("Allocation:  " & allocation.ToString())

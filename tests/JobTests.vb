@@ -174,9 +174,10 @@ Public Class ExampleTests
             System.Console.SetOut(console)
         End Try
         Dim lines = output.ToString().Split({Environment.NewLine}, StringSplitOptions.None)
-        Assert.Equal("Quantity:    192", lines(2))
-        Assert.Equal("MMInfo:      Fixed Amount By Price: (12000 / (50 * 1.25)) = 192 Units", lines(3))
-        Assert.Equal("There is no strategy class named NoSuchStrategy. The strategies are:", lines(4))
+        Assert.StartsWith("Parameter:   Fixed Amount = 12000 (default 10000): The fixed amount of cash to be allocated", lines(2))
+        Assert.Equal("Quantity:    192", lines(5))
+        Assert.Equal("MMInfo:      Fixed Amount By Price: (12000 / (50 * 1.25)) = 192 Units", lines(6))
+        Assert.Equal("There is no strategy class named NoSuchStrategy. The strategies are:", lines(7))
         Assert.Contains("pmFixedGroupAllocation", output.ToString())
     End Sub
 End Class

@@ -18,6 +18,13 @@ Public MustInherit Class pmStrategyBase
     Protected MustOverride Sub SetInitialValues()
     Protected MustOverride Sub RecalcControlVariables()
 
+    ''' <summary>The parameters in the order the strategy added them, as the host reads them.</summary>
+    Public ReadOnly Property Parameters As IList(Of exParameterRecord)
+        Get
+            Return parameterList.AsReadOnly()
+        End Get
+    End Property
+
     Protected Sub AddParameter(ByVal name As String, ByVal paramType As exParamType, ByVal defaultValue As Double, ByVal description As String)
         parameterList.Add(New exParameterRecord With {.Name = name, .ParamType = paramType, .DefaultValue = defaultValue, .Value = defaultValue, .Description = description})
     End Sub
