@@ -48,9 +48,9 @@ Public Class FixedAmountWithATRRiskMoneyManager
             ' 9 down to 0 and reads closes up to bar 10.
             For histbar As Integer = HistoricalBars - 2 To 0 Step -1
                 Dim prevClose As Decimal = PriceClose(histbar + 1) * erate
-                ' A zero previous close ends the loop, so the average covers only the bars counted
-                ' before it.
-                If prevClose = 0 Then Exit For
+                ' A zero previous close skips this bar, so the average covers only the bars that
+                ' have one.
+                If prevClose = 0 Then Continue For
                 Dim highp As Decimal = PriceHigh(histbar) * erate
                 Dim lowp As Decimal = PriceLow(histbar) * erate
                 Dim hArray As Decimal = IIf(prevClose > highp, prevClose, highp)

@@ -51,7 +51,7 @@ Public Class FixedContractPerAmountMoneyManager
         Dim eq As Decimal = Equity
         Try
             ' Example: equity 50000 and amount 20000 give Int(2.5) = 2, times quantity 1 = 2. Int
-            ' rounds toward negative infinity, so Int(-0.5) = -1.
+            ' rounds toward negative infinity, so Int(-0.5) = -1, which is clamped to 0 below.
             qty = Int(eq / amt) * fixedQty
         Catch ex As Exception
             ' A failure such as an overflow returns zero with the error text instead of throwing.
@@ -59,7 +59,9 @@ Public Class FixedContractPerAmountMoneyManager
             result.MMInfo = MyBase.StrategyName & ": Error calculating " & txt & "s. " & ex.Message
             Return result
         End Try
-        ' The cap is applied before rounding, so RTZR gets a value no larger than the maximum.
+        ' Negative equity gives 0, and the cap is applied before rounding, so RTZR gets a value
+        ' no larger than the maximum.
+        If qty < 0 Then qty = 0
         If qty > mc Then qty = mc
         qty = RTZR(CStr(qty), roundn)
         result.MMContracts = qty

@@ -122,10 +122,10 @@ Public Class FixedFractionalWithATRRiskMoneyManager
             ' keeps the QA rows in date order.
             For i As Integer = HistoricalBars - 2 To 0 Step -1
                 pPrevClose = PriceClose(i + 1) * erate
-                ' A zero previous close ends the whole loop, not just this bar, so newer bars
-                ' after it are not counted. If it happens on the first pass, barCount stays 0 and
-                ' the ATR is 0.
-                If pPrevClose = 0 Then Exit For
+                ' A zero previous close (a bar before the history starts) skips this bar only,
+                ' so the newer bars are still counted. If every bar is skipped, barCount stays 0
+                ' and the ATR is 0.
+                If pPrevClose = 0 Then Continue For
                 pHigh = PriceHigh(i) * erate
                 pLow = PriceLow(i) * erate
                 ' True range is max(prevClose, high) - min(prevClose, low). Example: prev close

@@ -130,10 +130,11 @@ Public Class FixedFractionalWithMarginMoneyManagement
 
         Dim currResult As New pmExData.exMMResultRecord
         Try
+            ' The divisor shown is the margin times the multiple, the allocation per position.
             If exchRate <> 1 Then
-                MMInfo = "((" & RTZ(pctRisk.ToString) & " * " & RTZ(equity.ToString) & ") / (" & RTZ(marginReq.ToString) & " * " & exchRate.ToString & ")) = " & Math.Floor(CDec(calcQtyDbl)).ToString & " " & model & "s"
+                MMInfo = "((" & RTZ(pctRisk.ToString) & " * " & RTZ(equity.ToString) & ") / (" & RTZ((marginReq * CDec(multipl)).ToString) & " * " & exchRate.ToString & ")) = " & Math.Floor(CDec(calcQtyDbl)).ToString & " " & model & "s"
             Else
-                MMInfo = "((" & RTZ(pctRisk.ToString) & " * " & RTZ(equity.ToString) & ") / " & RTZ(marginReq.ToString) & ") = " & Math.Floor(CDec(calcQtyDbl)).ToString & " " & model & "s"
+                MMInfo = "((" & RTZ(pctRisk.ToString) & " * " & RTZ(equity.ToString) & ") / " & RTZ((marginReq * CDec(multipl)).ToString) & ") = " & Math.Floor(CDec(calcQtyDbl)).ToString & " " & model & "s"
             End If
             ' Flooring drops any fraction left after rounding, e.g. 2.7 becomes 2. MMInfo
             ' shows the same floored figure.

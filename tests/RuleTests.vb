@@ -45,6 +45,7 @@ Public Class RuleTests
         Assert.Equal(0, margin.ApplyMM(50, -100000, 1).MMContracts)
         Assert.Equal(0, New FixedAmountMoneyManager().ApplyMM(-50, 0, 1).MMContracts)
         Assert.Equal(0, New FixedFractionalByPriceMoneyManagement().ApplyMM(-25, 100000, 1).MMContracts)
+        Assert.Equal(0, New FixedContractPerAmountMoneyManager().ApplyMM(10, -30000, 1).MMContracts)
         Dim atr As New FixedFractionalWithATRRiskMoneyManager
         atr.SetParameterValue("ATR Lookback", 3)
         atr.PriceBars = FourBars()
@@ -119,9 +120,10 @@ Public Class RuleTests
         Dim r = amount.ApplyMM(104, 0, 0.5)
         Assert.Equal(100, r.MMContracts)
         Assert.Equal("Fixed Amount with ATR Risk: (10000 / 100) = 100 s", r.MMInfo)
-        ' A lookback longer than the history meets a missing close first and gives no ATR.
+        ' A lookback longer than the history skips the bar with no previous close and averages
+        ' the three true ranges that remain, an ATR of 4.
         mm.SetParameterValue("ATR Lookback", 4)
-        Assert.Equal(0, mm.ApplyMM(104, 100000, 1).MMContracts)
+        Assert.Equal(25, mm.ApplyMM(104, 100000, 1).MMContracts)
     End Sub
 
     <Fact>
