@@ -53,17 +53,17 @@ Public Class FixedAmountWithATRRiskMoneyManager
                 If prevClose = 0 Then Continue For
                 Dim highp As Decimal = PriceHigh(histbar) * erate
                 Dim lowp As Decimal = PriceLow(histbar) * erate
-                Dim hArray As Decimal = IIf(prevClose > highp, prevClose, highp)
-                Dim lArray As Decimal = IIf(prevClose < lowp, prevClose, lowp)
+                Dim trueHigh As Decimal = IIf(prevClose > highp, prevClose, highp)
+                Dim trueLow As Decimal = IIf(prevClose < lowp, prevClose, lowp)
                 ' Example: previous close 106, high 104 and low 98 give 106 - 98 = 8. With a
                 ' previous close of 100 the range is 104 - 98 = 6.
-                Dim trange As Decimal = hArray - lArray
+                Dim trange As Decimal = trueHigh - trueLow
                 count += 1
                 sum += trange
                 If (QALog) Then
                     WriteToQALog(PriceDate(histbar).ToString("yyyyMMdd HHmm") & vbTab & prevClose.ToString & vbTab & _
-                                 highp.ToString & vbTab & lowp.ToString & vbTab & hArray.ToString & vbTab & _
-                                 lArray.ToString & vbTab & trange.ToString)
+                                 highp.ToString & vbTab & lowp.ToString & vbTab & trueHigh.ToString & vbTab & _
+                                 trueLow.ToString & vbTab & trange.ToString)
                 End If
             Next
             ' If no bar was counted the ATR stays 0, which makes the basis 0 and the size 0.
@@ -95,11 +95,11 @@ Public Class FixedAmountWithATRRiskMoneyManager
             qaRow = QALogRow + 1
         End If
         Dim ATR As Decimal = ATRValue(exchRate)
-        Dim muliplier As Decimal = multipl
+        Dim multiplier As Decimal = multipl
         Dim pointValue As Decimal = InstRec.PointValue
         ' Example: multiplier 2, ATR 1.5 and point value 50 give a basis of 150. At rate 1, 10000
         ' / 150 = 66.67, which floors to 66.
-        basis = muliplier * ATR * pointValue
+        basis = multiplier * ATR * pointValue
         Dim txt As String = ""
         Select Case InstRec.AssetClass
             Case 1
@@ -135,7 +135,7 @@ Public Class FixedAmountWithATRRiskMoneyManager
             WriteToQALog("PM ATR" & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & ATR.ToString)
             WriteToQALog("")
             WriteToQALog("Fixed Amount" & vbTab & famt.ToString)
-            WriteToQALog("Multiple" & vbTab & muliplier.ToString)
+            WriteToQALog("Multiple" & vbTab & multiplier.ToString)
             WriteToQALog("Point Value" & vbTab & pointValue.ToString)
             WriteToQALog("Exchange Rate" & vbTab & exchRate.ToString)
             WriteToQALog("Round To Nearest" & vbTab & roundn.ToString)

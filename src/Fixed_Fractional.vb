@@ -15,8 +15,8 @@ Public Class FixedFractionalWithATRRiskMoneyManager
     Public Overrides Function ApplyMM(ByRef strikePrice As Double, ByRef equity As Double, ByRef exchRate As Double) As exMMResultRecord
         Try
             Dim calcInfo As String
-            Dim contPrice As Decimal
-            Dim risk As Decimal
+            Dim eq As Decimal
+            Dim multiple As Decimal
             Dim pointValue As Decimal
             Dim maxConts As Decimal
             Dim contracts As Decimal
@@ -24,7 +24,7 @@ Public Class FixedFractionalWithATRRiskMoneyManager
 
             Dim returnValue As exMMResultRecord
 
-            Dim idx As Integer = 0
+            Dim qaRow As Integer = 0
             Dim atr As Decimal
 
             If QALog Then
@@ -33,7 +33,7 @@ Public Class FixedFractionalWithATRRiskMoneyManager
                 WriteToQALog("Date" & vbTab & "Previous Close " & vbTab & "High" & vbTab & "Low" & vbTab & "TrueH" & vbTab & "TrueL" & vbTab & "TrueRange")
                 ' Captured after the header rows and before ATRValue writes its true range rows,
                 ' so the spreadsheet AVERAGE range on the XL ATR row covers exactly those rows.
-                idx = QALogRow + 1
+                qaRow = QALogRow + 1
             End If
 
             ' Prices are scaled by the exchange rate, so the ATR is in the same currency as
@@ -41,18 +41,18 @@ Public Class FixedFractionalWithATRRiskMoneyManager
             atr = ATRValue(exchRate)
 
             'convert values to decimal
-            contPrice = equity
-            risk = multipl
+            eq = equity
+            multiple = multipl
             pointValue = InstRec.PointValue
             maxConts = maxContracts
             contracts = 0
             calcInfo = ""
 
             'calculate number of contracts
-            If (risk * atr * pointValue) <> 0 Then
+            If (multiple * atr * pointValue) <> 0 Then
                 ' Example: equity 100000, risk 0.05, multiplier 1, ATR 2.5 and point value 50 give
                 ' 5000 / 125 = 40.
-                contracts = contPrice * pctRisk / (risk * atr * pointValue)
+                contracts = eq * pctRisk / (multiple * atr * pointValue)
             End If
 
             ' apply constraints
@@ -78,8 +78,8 @@ Public Class FixedFractionalWithATRRiskMoneyManager
             End Select
 
             'format calculation info string
-            calcInfo = "((" & RTZ(pctRisk.ToString()) & "*" & RTZ(contPrice.ToString()) & ") / "
-            calcInfo = calcInfo & "(" & RTZ(risk.ToString()) & "*" & RTZ(atr.ToString) & "*" & pointValue.ToString & ") = " & _
+            calcInfo = "((" & RTZ(pctRisk.ToString()) & "*" & RTZ(eq.ToString()) & ") / "
+            calcInfo = calcInfo & "(" & RTZ(multiple.ToString()) & "*" & RTZ(atr.ToString) & "*" & pointValue.ToString & ") = " & _
                         contracts.ToString & " " & contText & "s"
 
             'fill return result
@@ -88,12 +88,12 @@ Public Class FixedFractionalWithATRRiskMoneyManager
             returnValue.MMContracts = contracts
 
             If QALog Then
-                WriteToQALog("XL ATR" & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "=AVERAGE(G" & idx.ToString & ":G" & QALogRow.ToString & ")")
+                WriteToQALog("XL ATR" & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & "=AVERAGE(G" & qaRow.ToString & ":G" & QALogRow.ToString & ")")
                 WriteToQALog("PM ATR" & vbTab & vbTab & vbTab & vbTab & vbTab & vbTab & atr.ToString)
                 WriteToQALog("")
                 WriteToQALog("PctRisk" & vbTab & pctRisk.ToString())
-                WriteToQALog("Equity" & vbTab & contPrice.ToString())
-                WriteToQALog("Multiple" & vbTab & risk.ToString())
+                WriteToQALog("Equity" & vbTab & eq.ToString())
+                WriteToQALog("Multiple" & vbTab & multiple.ToString())
                 WriteToQALog("Point Value" & vbTab & pointValue.ToString())
                 WriteToQALog("Round To Nearest" & vbTab & roundn.ToString())
                 WriteToQALog(contText & "s" & vbTab & contracts.ToString())
@@ -254,25 +254,25 @@ Public Class FixedFractionalWithStdDeviationRiskMoneyManager
             Dim calcInfo As String
             calcInfo = ""
             ' Convert values to decimal
-            Dim contPrice As Decimal
-            contPrice = equity
+            Dim eq As Decimal
+            eq = equity
 
-            Dim risk As Decimal
-            risk = multipl
+            Dim multiple As Decimal
+            multiple = multipl
 
             Dim pointValue As Decimal
             pointValue = InstRec.PointValue
 
-            Dim mult As Decimal
+            Dim basis As Decimal
             ' Example: multiplier 2, deviation 1.5 and point value 50 give 150. Equity 100000 at
             ' 0.05 is 5000, and 5000 / 150 = 33.33 before rounding.
-            mult = (risk * sd * pointValue)
+            basis = (multiple * sd * pointValue)
 
             Dim contracts As Decimal = 0
             ' A zero divisor (zero deviation, multiplier or point value) leaves the quantity at 0
             ' instead of dividing.
-            If mult <> 0 Then
-                contracts = contPrice * pctRisk / mult
+            If basis <> 0 Then
+                contracts = eq * pctRisk / basis
             End If
 
             ' apply constraints
@@ -299,8 +299,8 @@ Public Class FixedFractionalWithStdDeviationRiskMoneyManager
             End Select
 
             ' format calculation info string   
-            calcInfo = "((" & RTZ(pctRisk.ToString()) & "*" & RTZ(contPrice.ToString()) & ") / "
-            calcInfo = calcInfo & "(" & RTZ(risk.ToString()) & "*" & RTZ(sd.ToString) & "*" & pointValue.ToString & ") = " & _
+            calcInfo = "((" & RTZ(pctRisk.ToString()) & "*" & RTZ(eq.ToString()) & ") / "
+            calcInfo = calcInfo & "(" & RTZ(multiple.ToString()) & "*" & RTZ(sd.ToString) & "*" & pointValue.ToString & ") = " & _
                         contracts.ToString & " " & contText & "s"
 
             ' fill return result
@@ -311,29 +311,29 @@ Public Class FixedFractionalWithStdDeviationRiskMoneyManager
 
             If QALog Then
                 Dim pText As String = ""
-                Dim bardCount As Integer = 0
+                Dim qaRow As Integer = 0
                 WriteToQALog("**** Fixed Fractional with Standard Deviation Risk for " & InstRec.Symbol & " on " & PriceDate().ToString("yyyyMMdd HHmm"))
                 WriteToQALog("Closing price array of " & nums.Count.ToString & " bars")
                 WriteToQALog(vbTab & "Date" & vbTab & "Close" & vbTab & "ExchRate" & vbTab & "Price")
                 ' Captured before the price rows are written, so the STDEV range spans exactly
                 ' those rows.
-                bardCount = QALogRow + 1
+                qaRow = QALogRow + 1
 
                 ' Writes oldest first, the reverse of the order used to collect the closes.
                 For idx As Integer = barCount - 1 To 0 Step -1
                     pText = vbTab & PriceDate(idx).ToString("yyyyMMdd HHmm") & vbTab & PriceClose(idx).ToString() & vbTab & exchRate.ToString & vbTab & nums(idx).ToString
                     WriteToQALog(pText)
                 Next
-                WriteToQALog("XL StdDev" & vbTab & vbTab & vbTab & vbTab & "=STDEV(E" & bardCount.ToString & ":E" & QALogRow.ToString & ")")
+                WriteToQALog("XL StdDev" & vbTab & vbTab & vbTab & vbTab & "=STDEV(E" & qaRow.ToString & ":E" & QALogRow.ToString & ")")
                 WriteToQALog("PM StdDev" & vbTab & vbTab & vbTab & vbTab & sd.ToString)
                 WriteToQALog("")
                 WriteToQALog("PctRisk" & vbTab & pctRisk.ToString())
-                WriteToQALog("Equity" & vbTab & contPrice.ToString())
-                WriteToQALog("Multiple" & vbTab & risk.ToString())
+                WriteToQALog("Equity" & vbTab & eq.ToString())
+                WriteToQALog("Multiple" & vbTab & multiple.ToString())
                 WriteToQALog("Point Value" & vbTab & pointValue.ToString())
                 WriteToQALog("Exchange Rate" & vbTab & exchRate.ToString)
                 WriteToQALog("Round To Nearest" & vbTab & roundn.ToString())
-                WriteToQALog("Basis" & vbTab & mult.ToString() & vbTab & "Std Dev * Multiple * Point Value")
+                WriteToQALog("Basis" & vbTab & basis.ToString() & vbTab & "Std Dev * Multiple * Point Value")
                 ' The row offsets count back from the Basis row just written: -6 PctRisk, -5
                 ' Equity, -8 PM StdDev (column E), -4 Multiple, -3 Point Value. Adding or removing
                 ' a WriteToQALog call between the PM StdDev and Basis rows breaks this formula.
@@ -401,7 +401,7 @@ Public Class FixedFractionalByPriceMoneyManagement
 
         Dim maxConts As Decimal = maxContracts
 
-        Dim contPrice As Decimal = equity
+        Dim eq As Decimal = equity
 
         Dim contracts, price As Decimal
         price = 0
@@ -421,7 +421,7 @@ Public Class FixedFractionalByPriceMoneyManagement
 
                 ' Example: equity 100000 at 0.05 with price 25 and rate 1 gives 5000 / 25 = 200. A
                 ' negative price gives a negative result, which is then clamped to 0.
-                contracts = contPrice * pctRisk / price
+                contracts = eq * pctRisk / price
                 If contracts < 0 Then
                     contracts = 0
                 End If
@@ -437,7 +437,7 @@ Public Class FixedFractionalByPriceMoneyManagement
             Catch ex As Exception
                 ' A failed calculation is shown in a message box and not rethrown. The method
                 ' carries on with whatever contracts held at that point.
-                MsgBox("eq=" & contPrice.ToString & vbCrLf & "pctRisk=" & pctRisk.ToString & vbCrLf & "price=" & strikePrice.ToString)
+                MsgBox("eq=" & eq.ToString & vbCrLf & "pctRisk=" & pctRisk.ToString & vbCrLf & "price=" & strikePrice.ToString)
             End Try
         End If
 
@@ -459,11 +459,11 @@ Public Class FixedFractionalByPriceMoneyManagement
 
             ' format calculation info string
             If exchRate <> 1 Then
-                calcInfo = "((" & RTZ(pctRisk.ToString()) & " * " & RTZ(contPrice.ToString()) & ") / " & _
+                calcInfo = "((" & RTZ(pctRisk.ToString()) & " * " & RTZ(eq.ToString()) & ") / " & _
                             "(" & RTZ(strikePrice.ToString()) & " * " & exchRate.ToString & ")) = " & _
                             Math.Floor(contracts).ToString & " " & contText & "s"
             Else
-                calcInfo = "((" & RTZ(pctRisk.ToString()) & " * " & RTZ(contPrice.ToString()) & ") / " & _
+                calcInfo = "((" & RTZ(pctRisk.ToString()) & " * " & RTZ(eq.ToString()) & ") / " & _
                             RTZ(strikePrice.ToString()) & ") = " & _
                             Math.Floor(contracts).ToString & " " & contText & "s"
             End If
@@ -483,7 +483,7 @@ Public Class FixedFractionalByPriceMoneyManagement
             WriteToQALog("Round To Nearest" & vbTab & roundn.ToString)
             WriteToQALog("Market Value" & vbTab & price.ToString)
             WriteToQALog("PctRisk" & vbTab & pctRisk.ToString())
-            WriteToQALog("Equity" & vbTab & contPrice.ToString())
+            WriteToQALog("Equity" & vbTab & eq.ToString())
             WriteToQALog(contText & "s" & vbTab & returnValue.MMContracts.ToString)
             WriteToQALog("")
         End If
@@ -537,7 +537,7 @@ Public Class FixedFractionalByMarketValueMoneyManagement
 
         Dim maxConts As Decimal = maxContracts
 
-        Dim contPrice As Decimal = equity
+        Dim eq As Decimal = equity
 
         Dim contracts, price As Decimal
         contracts = 0
@@ -558,7 +558,7 @@ Public Class FixedFractionalByMarketValueMoneyManagement
 
                 ' Example: price 2000, point value 50 and rate 1 give a market value of 100000.
                 ' Equity 1000000 at 0.05 is 50000, which is 0.5 of a unit and floors to 0.
-                contracts = contPrice * pctRisk / price
+                contracts = eq * pctRisk / price
                 If contracts < 0 Then
                     contracts = 0
                 End If
@@ -573,7 +573,7 @@ Public Class FixedFractionalByMarketValueMoneyManagement
             Catch ex As Exception
                 ' A failed calculation is shown in a message box and not rethrown. The method
                 ' carries on with the quantity it had.
-                MsgBox("eq=" & contPrice.ToString & vbCrLf & "pctRisk=" & pctRisk.ToString & vbCrLf & "price=" & strikePrice.ToString & vbCrLf & "point value=" & cPointValue.ToString)
+                MsgBox("eq=" & eq.ToString & vbCrLf & "pctRisk=" & pctRisk.ToString & vbCrLf & "price=" & strikePrice.ToString & vbCrLf & "point value=" & cPointValue.ToString)
             End Try
         End If
 
@@ -595,11 +595,11 @@ Public Class FixedFractionalByMarketValueMoneyManagement
 
             ' format calculation info string
             If exchRate <> 1 Then
-                calcInfo = "((" & RTZ(pctRisk.ToString()) & " * " & RTZ(contPrice.ToString()) & ") / " & _
+                calcInfo = "((" & RTZ(pctRisk.ToString()) & " * " & RTZ(eq.ToString()) & ") / " & _
                             "(" & RTZ(strikePrice.ToString()) & " * " & RTZ(cPointValue.ToString) & " * " & exchRate.ToString & ")) = " & _
                             Math.Floor(contracts).ToString & " " & contText & "s"
             Else
-                calcInfo = "((" & RTZ(pctRisk.ToString()) & " * " & RTZ(contPrice.ToString()) & ") / " & _
+                calcInfo = "((" & RTZ(pctRisk.ToString()) & " * " & RTZ(eq.ToString()) & ") / " & _
                             "(" & RTZ(strikePrice.ToString()) & " * " & RTZ(cPointValue.ToString) & ")) = " & _
                             Math.Floor(contracts).ToString & " " & contText & "s"
             End If
@@ -619,7 +619,7 @@ Public Class FixedFractionalByMarketValueMoneyManagement
             WriteToQALog("Round To Nearest" & vbTab & roundn.ToString)
             WriteToQALog("Market Value" & vbTab & price.ToString)
             WriteToQALog("PctRisk" & vbTab & pctRisk.ToString())
-            WriteToQALog("Equity" & vbTab & contPrice.ToString())
+            WriteToQALog("Equity" & vbTab & eq.ToString())
             WriteToQALog(contText & "s" & vbTab & returnValue.MMContracts.ToString)
             WriteToQALog("")
         End If

@@ -87,7 +87,7 @@ Public Class FixedFractionalWithMarginMoneyManagement
         Dim marginReq As Decimal
         Dim calcQtyDbl As Double
         Dim MMInfo As String
-        Dim model As String = ""
+        Dim contText As String = ""
 
         marginReq = InstRec.Margin
         If InstRec.MarginType = pmExData.exMarginType.MarginPercent Then
@@ -121,20 +121,20 @@ Public Class FixedFractionalWithMarginMoneyManagement
         ' shows "s" alone.
         Select Case InstRec.AssetClass
             Case pmExData.exAssetClass.Stocks
-                model = "Share"
+                contText = "Share"
             Case pmExData.exAssetClass.Futures
-                model = "Contract"
+                contText = "Contract"
             Case pmExData.exAssetClass.Forex
-                model = "Unit"
+                contText = "Unit"
         End Select
 
         Dim currResult As New pmExData.exMMResultRecord
         Try
             ' The divisor shown is the margin times the multiple, the allocation per position.
             If exchRate <> 1 Then
-                MMInfo = "((" & RTZ(pctRisk.ToString) & " * " & RTZ(equity.ToString) & ") / (" & RTZ((marginReq * CDec(multipl)).ToString) & " * " & exchRate.ToString & ")) = " & Math.Floor(CDec(calcQtyDbl)).ToString & " " & model & "s"
+                MMInfo = "((" & RTZ(pctRisk.ToString) & " * " & RTZ(equity.ToString) & ") / (" & RTZ((marginReq * CDec(multipl)).ToString) & " * " & exchRate.ToString & ")) = " & Math.Floor(CDec(calcQtyDbl)).ToString & " " & contText & "s"
             Else
-                MMInfo = "((" & RTZ(pctRisk.ToString) & " * " & RTZ(equity.ToString) & ") / " & RTZ((marginReq * CDec(multipl)).ToString) & ") = " & Math.Floor(CDec(calcQtyDbl)).ToString & " " & model & "s"
+                MMInfo = "((" & RTZ(pctRisk.ToString) & " * " & RTZ(equity.ToString) & ") / " & RTZ((marginReq * CDec(multipl)).ToString) & ") = " & Math.Floor(CDec(calcQtyDbl)).ToString & " " & contText & "s"
             End If
             ' Flooring drops any fraction left after rounding, e.g. 2.7 becomes 2. MMInfo
             ' shows the same floored figure.
@@ -150,7 +150,7 @@ Public Class FixedFractionalWithMarginMoneyManagement
                 WriteToQALog("Margin Requirement" & vbTab & marginReq.ToString)
                 WriteToQALog("PctRisk" & vbTab & pctRisk.ToString)
                 WriteToQALog("Equity" & vbTab & equity.ToString)
-                WriteToQALog(model & "s" & vbTab & currResult.MMContracts.ToString)
+                WriteToQALog(contText & "s" & vbTab & currResult.MMContracts.ToString)
                 WriteToQALog("")
             End If
 
