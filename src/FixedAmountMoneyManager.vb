@@ -45,11 +45,11 @@ Public Class FixedAmountMoneyManager
         Dim txt As String = ""
         ' Asset classes other than 1 to 3 leave the label empty, so the text ends in a bare "s".
         Select Case InstRec.AssetClass
-            Case 1
+            Case exAssetClass.Futures
                 txt = "Contract"
-            Case 2
+            Case exAssetClass.Forex
                 txt = "Unit"
-            Case 3
+            Case exAssetClass.Stocks
                 txt = "Share"
             Case Else
         End Select

@@ -102,11 +102,11 @@ Public Class FixedAmountWithATRRiskMoneyManager
         basis = multiplier * ATR * pointValue
         Dim txt As String = ""
         Select Case InstRec.AssetClass
-            Case 1
+            Case exAssetClass.Futures
                 txt = "Contract"
-            Case 2
+            Case exAssetClass.Forex
                 txt = "Unit"
-            Case 3
+            Case exAssetClass.Stocks
                 txt = "Share"
             Case Else
         End Select

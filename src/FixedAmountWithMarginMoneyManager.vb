@@ -29,9 +29,9 @@ Public Class FixedAmountWithMarginMoneyManager
         ' The margin arithmetic is kept as text for the explanation, and it is built before margin
         ' is overwritten below.
         Dim ps As String = margin.ToString
-        ' MarginType 2 holds margin as a percentage of price, so margin 10 at price 50 gives 5 per
+        ' MarginPercent holds margin as a percentage of price, so margin 10 at price 50 gives 5 per
         ' unit. Any other type uses the margin as it stands.
-        If InstRec.MarginType = 2 Then
+        If InstRec.MarginType = exMarginType.MarginPercent Then
             ps = " ((" & margin.ToString & " / 100) * " & strikePrice.ToString & ")"
             margin = (margin / 100) * strikePrice
         End If
@@ -48,11 +48,11 @@ Public Class FixedAmountWithMarginMoneyManager
         End If
         Dim txt As String = ""
         Select Case InstRec.AssetClass
-            Case 1
+            Case exAssetClass.Futures
                 txt = "Contract"
-            Case 2
+            Case exAssetClass.Forex
                 txt = "Unit"
-            Case 3
+            Case exAssetClass.Stocks
                 txt = "Share"
             Case Else
         End Select
