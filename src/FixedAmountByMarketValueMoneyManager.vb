@@ -31,7 +31,6 @@ Public Class FixedAmountByMarketValueMoneyManager
         Dim pointValue As Decimal = InstRec.PointValue
         Dim MMInfo As String = ""
         Dim basis As Decimal = 0
-        Dim eq As Decimal = Equity
         Dim maxqty As Decimal = maxContracts
         Dim contracts As Decimal
         Dim famt As Decimal = fixedAmt

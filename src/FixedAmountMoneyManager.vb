@@ -31,7 +31,6 @@ Public Class FixedAmountMoneyManager
     Public Overrides Function ApplyMM(ByRef strikePrice As Double, ByRef equity As Double, ByRef exchRate As Double) As pmInterface.pmExData.exMMResultRecord
         Dim MMInfo As String = ""
         Dim basis As Decimal = 0
-        Dim eq As Decimal = Equity
         Dim maxqty As Decimal = maxContracts
         Dim contracts As Decimal
         Dim famt As Decimal = fixedAmt

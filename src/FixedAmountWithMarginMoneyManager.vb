@@ -38,7 +38,6 @@ Public Class FixedAmountWithMarginMoneyManager
 
         Dim MMInfo As String = ""
         Dim basis As Decimal = 0
-        Dim eq As Decimal = Equity
         Dim maxqty As Decimal = maxContracts
         Dim contracts As Decimal
         Dim famt As Decimal = fixedAmt
